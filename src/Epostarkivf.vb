@@ -46,7 +46,7 @@ Public Class Epostarkivf
             .ForeColor = Color.White
             .Font = New Font(DataGridView1.Font, FontStyle.Bold)
         End With
-        DataGridView1.Columns(0).Width = 0
+        DataGridView1.Columns(0).Width = DataGridView1.Columns(0).MinimumWidth
         DataGridView1.Columns(1).Width = 150
         DataGridView1.Columns(2).Width = 120
         DataGridView1.Columns(4).Width = 150

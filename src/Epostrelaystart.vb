@@ -128,7 +128,7 @@ Private Shared Function GetSystemMenu( _
         End With
 
 
-        DataGridView1.Columns(0).Width = 0
+        DataGridView1.Columns(0).Width = DataGridView1.Columns(0).MinimumWidth
         DataGridView1.Columns(1).Width = 150
 
         startade.Text = "Antal epost sedan " & Today & "  " & Now().ToLongTimeString.ToString
