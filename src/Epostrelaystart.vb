@@ -107,7 +107,7 @@ Private Shared Function GetSystemMenu( _
         odbcsourcer = "VadminODBC"
         odbclosen = "<db-password>"
 
-        SMTPservernamn = "mailout.telia.com"
+        SMTPservernamn = My.Settings.SMTPservernamn
         SMTPUser = "relay.sender@mail.example"
         SMTPPassW = "<smtp-password>"
         Dim workingArea As Rectangle = Screen.PrimaryScreen.WorkingArea
@@ -222,7 +222,7 @@ Private Shared Function GetSystemMenu( _
                 senastprisfil = grupp & knr
                 ' This must name the same folder that skapaprisfil writes to. If the file does not
                 ' exist, the Attachment constructor throws and the send is recorded as "GickEj".
-                Dim path As String = "c:\prisfiler\" & grupp & knr & ".csv"
+                Dim path As String = "C:/Prisfiler/" & grupp & knr & ".csv"
                 ToDo.Attachments.Add(New System.Net.Mail.Attachment(path))
             End If
             ' The mail is sent only when both addresses contain "@". Otherwise nothing is sent and

@@ -1,0 +1,33 @@
+Namespace My
+
+    <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+
+        Public Shared ReadOnly Property [Default]() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1")> _
+        Public ReadOnly Property SMTPservernamn() As String
+            Get
+                Return CType(Me("SMTPservernamn"), String)
+            End Get
+        End Property
+    End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.Epostrelay.My.MySettings
+            Get
+                Return Global.Epostrelay.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
