@@ -187,6 +187,7 @@ Private Shared Function GetSystemMenu( _
             Dim SmtpMail As New SmtpClient
             Dim ToDo As New MailMessage
             SmtpMail.Credentials = New System.Net.NetworkCredential(SMTPUser, SMTPPassW)
+            SmtpMail.EnableSsl = True
             SmtpMail.Host = SMTPservernamn
             ToDo = New MailMessage
 
