@@ -183,9 +183,9 @@ Private Shared Function GetSystemMenu( _
         Dim grupp As String = ""
         Dim knr As String = ""
         Dim menytext As String = ""
+        Dim SmtpMail As New SmtpClient
+        Dim ToDo As New MailMessage
         Try
-            Dim SmtpMail As New SmtpClient
-            Dim ToDo As New MailMessage
             SmtpMail.Credentials = New System.Net.NetworkCredential(SMTPUser, SMTPPassW)
             SmtpMail.EnableSsl = True
             SmtpMail.Host = SMTPservernamn
@@ -239,6 +239,12 @@ Private Shared Function GetSystemMenu( _
             End If
         Catch ex As Exception
             skickadestatus = "GickEj"
+        Finally
+            ' This closes the attached price file, which skapaprisfil may rewrite for a later mail.
+            ' Under Mono, MailMessage.Dispose leaves the attachments open.
+            ToDo.Attachments.Dispose()
+            ToDo.Dispose()
+            SmtpMail.Dispose()
         End Try
 
         Return skickaepost

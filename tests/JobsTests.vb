@@ -61,14 +61,19 @@ Public Class JobsTests
     <Fact>
     Public Sub MbMailGetsTheCustomersPriceFile()
         Customer("485550", 3)
+        Customer("485551", 3)
         Product("P1", "Torv", 0, "TA", 100.4, 90.5, 80)
         Discount("485550", "TA", Nothing, 3, 10, Nothing)
+        ' The third mail rewrites the first one's price file, which a sent mail must not hold open.
         Queue("inkommandeepost", "1", "MB- TA 485550", "2026-12-15 09:00", "mb@mail.example", "kund@mail.example", "Prislista", "Se bifogad fil")
+        Queue("inkommandeepost", "2", "MB- TA 485551", "2026-12-15 09:01", "mb@mail.example", "kund@mail.example", "Prislista", "Se bifogad fil")
+        Queue("inkommandeepost", "3", "MB- TA 485550", "2026-12-15 09:02", "mb@mail.example", "kund@mail.example", "Prislista", "Se bifogad fil")
         Using start As New Epostrelaystart()
             start.Show()
             Raise(start.Timer1, "OnTick", EventArgs.Empty)
         End Using
-        Dim mail As String = Mails().Single()
+        Assert.Equal(3, Mails().Length)
+        Dim mail As String = Mails().First(Function(m) m.Contains("filename=TA485550.csv"))
         Dim attached As String = Text.RegularExpressions.Regex.Match(mail, "filename=TA485550\.csv\r?\n\r?\n([A-Za-z0-9+/=\r\n]+)").Groups(1).Value
         Dim lines As String() = Text.Encoding.UTF8.GetString(Convert.FromBase64String(attached)).Trim(ChrW(&HFEFF), vbCr, vbLf).Split({vbCrLf}, StringSplitOptions.None)
         Assert.Equal({"Produktnr;Produktnamn;Prisfaktor;Enhet;CirkaPris;ButiksPris;Ertpris", "P1;Torv;1;st;100;91;72"}, lines)
