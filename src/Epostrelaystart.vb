@@ -586,7 +586,7 @@ Private Shared Function GetSystemMenu( _
             skickaepost(epostfrom, eposttill, epostsubject, epostbody)
             sparatillarkiv()
 
-            Debugger.Break()
+            If Debugger.IsAttached Then Debugger.Break()
 
             markeraklart(mytimestamp)
             nr = nr + 1
@@ -693,7 +693,7 @@ Private Shared Function GetSystemMenu( _
 
         Dim myprevtimestamp As String
         myprevtimestamp = ""
-        Debugger.Break()
+        If Debugger.IsAttached Then Debugger.Break()
         While drOrderHead.Read()
 
             mytimestamp = nullhantering(drOrderHead("mytimestamp"), "S")
@@ -782,7 +782,7 @@ Private Shared Function GetSystemMenu( _
         grupp = Microsoft.VisualBasic.Left(menytext, InStr(menytext, " ") - 1)
         knr = Microsoft.VisualBasic.Right(menytext, Len(menytext) - (Len(grupp) + 1))
         Dim svar As String = skapaprisfil(grupp, knr)
-        Debugger.Break()
+        If Debugger.IsAttached Then Debugger.Break()
 
     End Sub
     Public Function skapaprisfil(ByVal pgr As String, ByVal knr As String)
