@@ -279,6 +279,7 @@ Private Shared Function GetSystemMenu( _
         Dim drOrderHead As System.Data.Odbc.OdbcDataReader
         objCmd = New System.Data.Odbc.OdbcCommand(SQL, objConn)
         drOrderHead = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
+        If drOrderHead Is Nothing Then Exit Sub
         Dim nyefront As String
         nyefront = ""
         While drOrderHead.Read()
@@ -901,6 +902,7 @@ Private Shared Function GetSystemMenu( _
         ' empty in the shown call.
         cmd.Parameters.AddWithValue("@rabattmallnr", If(mall1, ""))
         dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+        If dr Is Nothing Then Exit Function
         i = 1
         While dr.Read()
             rab(i, 1) = nullhantering(dr("produktgrupp"), "S")

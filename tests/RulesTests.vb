@@ -24,6 +24,19 @@ Public Class RulesTests
             Raise(start.Timer1, "OnTick", EventArgs.Empty)
             Assert.Equal(1, Rows("Emailrelay", "SELECT * FROM epostarkiv").Rows.Count)
             Assert.Equal(1, Rows("Emailrelay", "SELECT * FROM inkommandeepost").Rows.Count)
+            ' With the database unreachable (the program's account locked), the tick ends at once.
+            Using root As New System.Data.Odbc.OdbcConnection("DSN=VadminODBC;Uid=root")
+                root.Open()
+                Dim account As New System.Data.Odbc.OdbcCommand("ALTER USER v2000@localhost ACCOUNT LOCK", root)
+                account.ExecuteNonQuery()
+                Try
+                    Raise(start.Timer1, "OnTick", EventArgs.Empty)
+                Finally
+                    account.CommandText = "ALTER USER v2000@localhost ACCOUNT UNLOCK"
+                    account.ExecuteNonQuery()
+                End Try
+            End Using
+            Assert.Equal(1, Rows("Emailrelay", "SELECT * FROM inkommandeepost").Rows.Count)
         End Using
     End Sub
 
