@@ -126,8 +126,11 @@ Public Class Epostarkivf
         sqlcmd1.Parameters.AddWithValue("@eposttill", If(eposttill, ""))
         sqlcmd1.Parameters.AddWithValue("@epostsubject", If(epostsubject, ""))
         sqlcmd1.Parameters.AddWithValue("@epostbody", If(epostbody, ""))
-        sqlcmd1.ExecuteNonQuery()
-        sqlconn.Close()
+        Try
+            sqlcmd1.ExecuteNonQuery()
+        Finally
+            sqlconn.Close()
+        End Try
 
 
     End Sub
@@ -169,20 +172,23 @@ Public Class Epostarkivf
         Sqlcmd1 = New OdbcCommand(sqlhamtapost, sqlconn)
         Sqlcmd1.Parameters.AddWithValue("@mytimestamp", If(mytimest, ""))
 
-        dr1 = Sqlcmd1.ExecuteReader(System.Data.CommandBehavior.CloseConnection)
+        Try
+            dr1 = Sqlcmd1.ExecuteReader(System.Data.CommandBehavior.CloseConnection)
 
-        Do While dr1.Read()
-            mytimestamp = nullhantering(dr1("mytimestamp"), "S")
-            fromsystem = nullhantering(dr1("fromsystem"), "S")
-            regdatum = nullhantering(dr1("regdatum"), "S")
-            epostfrom = nullhantering(dr1("epostfrom"), "S")
-            eposttill = nullhantering(dr1("eposttill"), "S")
-            epostsubject = nullhantering(dr1("epostsubject"), "S")
-            epostbody = nullhantering(dr1("epostbody"), "S")
+            Do While dr1.Read()
+                mytimestamp = nullhantering(dr1("mytimestamp"), "S")
+                fromsystem = nullhantering(dr1("fromsystem"), "S")
+                regdatum = nullhantering(dr1("regdatum"), "S")
+                epostfrom = nullhantering(dr1("epostfrom"), "S")
+                eposttill = nullhantering(dr1("eposttill"), "S")
+                epostsubject = nullhantering(dr1("epostsubject"), "S")
+                epostbody = nullhantering(dr1("epostbody"), "S")
 
-        Loop
+            Loop
 
-        sqlconn.Close()
+        Finally
+            sqlconn.Close()
+        End Try
 
 
 

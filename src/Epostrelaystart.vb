@@ -599,7 +599,7 @@ Private Shared Function GetSystemMenu( _
         SQL = "DELETE FROM inkommandeepost "
         SQL = SQL & " Where klart = 'Klart' "
         objCmd = New System.Data.Odbc.OdbcCommand(SQL, objConn)
-
+        objCmd.ExecuteNonQuery()
 
         objConn.Close()
 
@@ -720,6 +720,7 @@ Private Shared Function GetSystemMenu( _
         objConn.Close()
         objConn = New System.Data.Odbc.OdbcConnection(strConnString)
         objConn.Open()
+        objConn.Close()
 
         fornya()
     End Sub
