@@ -117,7 +117,7 @@ Public Class Epostarkivf
         sqlcmd1 = New OdbcCommand(sqlinsert, sqlconn)
         ' The queued row gets a new timestamp key instead of the archived one, so it is a separate
         ' record from the archive entry.
-        sqlcmd1.Parameters.AddWithValue("@Mytimestamp", CStr(gettimestamp()))
+        sqlcmd1.Parameters.AddWithValue("@Mytimestamp", gettimestamp())
         sqlcmd1.Parameters.AddWithValue("@fromsystem", If(fromsystem, ""))
         ' CStr(Now()) uses the same current-culture date format that Today() puts in the date
         ' boxes.

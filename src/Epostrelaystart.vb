@@ -131,7 +131,7 @@ Private Shared Function GetSystemMenu( _
         DataGridView1.Columns(0).Width = DataGridView1.Columns(0).MinimumWidth
         DataGridView1.Columns(1).Width = 150
 
-        startade.Text = "Antal epost sedan " & Today & "  " & Now().ToLongTimeString.ToString
+        startade.Text = "Antal epost sedan " & Today & "  " & Now().ToLongTimeString
         Antalepost.Text = 0
 
 
@@ -166,7 +166,7 @@ Private Shared Function GetSystemMenu( _
         ' check.
         If Button1.Text = "Starta bevakningen" Then
             Button1.Text = "Timer started"
-            startade.Text = "Antal epost sedan " & Today & "  " & Now().ToLongTimeString.ToString
+            startade.Text = "Antal epost sedan " & Today & "  " & Now().ToLongTimeString
             Antalepost.Text = 0
             ' This is 30 000 ms, so the queue is polled every 30 s. Ticks run on the UI thread.
             Timer1.Interval = 30000
@@ -189,7 +189,6 @@ Private Shared Function GetSystemMenu( _
             SmtpMail.Credentials = New System.Net.NetworkCredential(SMTPUser, SMTPPassW)
             SmtpMail.EnableSsl = True
             SmtpMail.Host = SMTPservernamn
-            ToDo = New MailMessage
 
             ' For this sender the last 15 characters of fromsystem (ordnr) are appended to the
             ' subject, except for the password mail.
@@ -511,12 +510,12 @@ Private Shared Function GetSystemMenu( _
     Public Sub fornya()
         ' Rows are cleared first because Fill appends to the shared DataSet and would otherwise
         ' duplicate the grid.
-        DataGridView1.DataSource().Table().Rows().Clear()
+        DataGridView1.DataSource.Table.Rows.Clear()
         DataGridView1.DataSource = CreateDataSet().Tables(0).DefaultView
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        lblDateTime.Text = Now().ToLongTimeString.ToString
+        lblDateTime.Text = Now().ToLongTimeString
         getpost()
 
     End Sub
