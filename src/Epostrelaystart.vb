@@ -85,8 +85,8 @@ Private Shared Function GetSystemMenu( _
     End Function
     ''' <summary>
     ''' Greys out Close in the window's system menu, which also disables the title-bar close button.
-    ''' EnableMenuItem returns the previous state, where 0 means enabled and 1 means grayed, and -1
-    ''' when the item is missing.
+    ''' EnableMenuItem returns the previous state, MF_ENABLED or MF_GRAYED, and -1 when the item is
+    ''' missing.
     ''' </summary>
     Public Shared Sub Disable(ByVal form As Form)
         Dim result As Integer
@@ -94,7 +94,7 @@ Private Shared Function GetSystemMenu( _
         result = EnableMenuItem(GetSystemMenu _
            (form.Handle.ToInt32, False), SC_CLOSE, MF_GRAYED)
         Select Case result
-            Case 0, 1
+            Case MF_ENABLED, MF_GRAYED
                 ' success
             Case -1
                 Throw New Exception _
