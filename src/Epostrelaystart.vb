@@ -275,30 +275,30 @@ Private Shared Function GetSystemMenu( _
         SQL = SQL & "  order by regdatum  "
 
         Dim objCmd As System.data.Odbc.OdbcCommand
-        Dim drOrderHead As System.Data.Odbc.OdbcDataReader
+        Dim drEpost As System.Data.Odbc.OdbcDataReader
         objCmd = New System.Data.Odbc.OdbcCommand(SQL, objConn)
-        drOrderHead = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
-        If drOrderHead Is Nothing Then Exit Sub
+        drEpost = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
+        If drEpost Is Nothing Then Exit Sub
         Dim nyefront As String
         nyefront = ""
-        While drOrderHead.Read()
+        While drEpost.Read()
             ordnr = ""
             ' skickadestatus is reset for each row because skickaepost only ever sets it to
             ' "GickEj", never back.
             skickadestatus = ""
-            mytimestamp = nullhantering(drOrderHead("mytimestamp"), "S")
+            mytimestamp = nullhantering(drEpost("mytimestamp"), "S")
             If Len(nyefront) < 2 Then
                 nyefront = regdatum
             End If
 
-            fromsystem = nullhantering(drOrderHead("fromsystem"), "S")
+            fromsystem = nullhantering(drEpost("fromsystem"), "S")
             ordnr = Microsoft.VisualBasic.Right(fromsystem, 15)
-            myTStamp = nullhantering(drOrderHead("mytimestamp"), "S")
-            regdatum = nullhantering(drOrderHead("regdatum"), "S")
-            epostfrom = nullhantering(drOrderHead("epostfrom"), "S")
-            eposttill = nullhantering(drOrderHead("eposttill"), "S")
-            epostsubject = nullhantering(drOrderHead("epostsubject"), "S")
-            epostbody = nullhantering(drOrderHead("epostbody"), "S")
+            myTStamp = nullhantering(drEpost("mytimestamp"), "S")
+            regdatum = nullhantering(drEpost("regdatum"), "S")
+            epostfrom = nullhantering(drEpost("epostfrom"), "S")
+            eposttill = nullhantering(drEpost("eposttill"), "S")
+            epostsubject = nullhantering(drEpost("epostsubject"), "S")
+            epostbody = nullhantering(drEpost("epostbody"), "S")
             epostbody = replacedubblastrings(epostbody)
 
             ' The row is marked 'Try' before sending, so the next tick's Klart IS NULL query does
@@ -526,20 +526,20 @@ Private Shared Function GetSystemMenu( _
     ''' <summary>
     ''' Turns § back into apostrophes. A real § in the text also becomes an apostrophe.
     ''' </summary>
-    Public Function replacedubblastrings(ByVal nummer As String)
-        Do While InStr(nummer, "§") > 0
-            Mid(nummer, InStr(nummer, "§"), 1) = "'"
+    Public Function replacedubblastrings(ByVal strText As String)
+        Do While InStr(strText, "§") > 0
+            Mid(strText, InStr(strText, "§"), 1) = "'"
         Loop
-        Return nummer
+        Return strText
     End Function
     ''' <summary>
     ''' Apostrophes are stored as §. replacedubblastrings reverses this.
     ''' </summary>
-    Public Function tabortdubblastrings(ByVal nummer As String)
-        Do While InStr(nummer, "'") > 0
-            Mid(nummer, InStr(nummer, "'"), 1) = "§"
+    Public Function tabortdubblastrings(ByVal strText As String)
+        Do While InStr(strText, "'") > 0
+            Mid(strText, InStr(strText, "'"), 1) = "§"
         Loop
-        Return nummer
+        Return strText
     End Function
 
     Private Sub hand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles hand.Click
@@ -561,27 +561,27 @@ Private Shared Function GetSystemMenu( _
 
 
         Dim objCmd As System.data.Odbc.OdbcCommand
-        Dim drOrderHead As System.Data.Odbc.OdbcDataReader
+        Dim drEpost As System.Data.Odbc.OdbcDataReader
         objCmd = New System.Data.Odbc.OdbcCommand(SQL, objConn)
-        drOrderHead = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
+        drEpost = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
         Dim myprevtimestamp As String
         myprevtimestamp = ""
         ' Reads every row, including ones already marked, and marks each one 'Klart' regardless of
         ' the send result.
-        While drOrderHead.Read()
-            mytimestamp = nullhantering(drOrderHead("mytimestamp"), "S")
+        While drEpost.Read()
+            mytimestamp = nullhantering(drEpost("mytimestamp"), "S")
             If Len(myprevtimestamp) < 2 Then
                 myprevtimestamp = regdatum
             End If
 
 
-            fromsystem = nullhantering(drOrderHead("fromsystem"), "S")
+            fromsystem = nullhantering(drEpost("fromsystem"), "S")
 
-            regdatum = nullhantering(drOrderHead("regdatum"), "S")
-            epostfrom = nullhantering(drOrderHead("epostfrom"), "S")
-            eposttill = nullhantering(drOrderHead("eposttill"), "S")
-            epostsubject = nullhantering(drOrderHead("epostsubject"), "S")
-            epostbody = nullhantering(drOrderHead("epostbody"), "S")
+            regdatum = nullhantering(drEpost("regdatum"), "S")
+            epostfrom = nullhantering(drEpost("epostfrom"), "S")
+            eposttill = nullhantering(drEpost("eposttill"), "S")
+            epostsubject = nullhantering(drEpost("epostsubject"), "S")
+            epostbody = nullhantering(drEpost("epostbody"), "S")
             epostbody = replacedubblastrings(epostbody)
             skickaepost(epostfrom, eposttill, epostsubject, epostbody)
             sparatillarkiv()
@@ -687,27 +687,27 @@ Private Shared Function GetSystemMenu( _
 
 
         Dim objCmd As System.Data.Odbc.OdbcCommand
-        Dim drOrderHead As System.Data.Odbc.OdbcDataReader
+        Dim drEpost As System.Data.Odbc.OdbcDataReader
         objCmd = New System.Data.Odbc.OdbcCommand(SQL, objConn)
-        drOrderHead = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
+        drEpost = objCmd.ExecuteReader(CommandBehavior.CloseConnection)
 
         Dim myprevtimestamp As String
         myprevtimestamp = ""
         If Debugger.IsAttached Then Debugger.Break()
-        While drOrderHead.Read()
+        While drEpost.Read()
 
-            mytimestamp = nullhantering(drOrderHead("mytimestamp"), "S")
+            mytimestamp = nullhantering(drEpost("mytimestamp"), "S")
 
 
             myprevtimestamp = mytimestamp
 
-            fromsystem = nullhantering(drOrderHead("fromsystem"), "S")
+            fromsystem = nullhantering(drEpost("fromsystem"), "S")
 
-            regdatum = nullhantering(drOrderHead("regdatum"), "S")
-            epostfrom = nullhantering(drOrderHead("epostfrom"), "S")
-            eposttill = nullhantering(drOrderHead("eposttill"), "S")
-            epostsubject = nullhantering(drOrderHead("epostsubject"), "S")
-            epostbody = nullhantering(drOrderHead("epostbody"), "S")
+            regdatum = nullhantering(drEpost("regdatum"), "S")
+            epostfrom = nullhantering(drEpost("epostfrom"), "S")
+            eposttill = nullhantering(drEpost("eposttill"), "S")
+            epostsubject = nullhantering(drEpost("epostsubject"), "S")
+            epostbody = nullhantering(drEpost("epostbody"), "S")
             epostbody = replacedubblastrings(epostbody)
             sparatillarkiv()
             nr = nr + 1
@@ -1017,7 +1017,7 @@ Private Shared Function GetSystemMenu( _
         getkundpris = grundprisperson
 
     End Function
-    Public Function hamptakund(ByVal typ As String)
+    Public Function hamptakund(ByVal knr As String)
         hamptakund = "No"
 
         Dim objDB As System.Data.Odbc.OdbcConnection
@@ -1036,7 +1036,7 @@ Private Shared Function GetSystemMenu( _
 
         Dim cmd As System.Data.Odbc.OdbcCommand
         cmd = New System.Data.Odbc.OdbcCommand(SQL, objDB)
-        cmd.Parameters.AddWithValue("@kundnummer", If(typ, ""))
+        cmd.Parameters.AddWithValue("@kundnummer", If(knr, ""))
         dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
         ' If the customer is not found, kgrundnom keeps the previous customer's value and the
