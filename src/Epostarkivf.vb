@@ -82,10 +82,10 @@ Public Class Epostarkivf
         Me.Close()
     End Sub
     Sub sparatillinkommande()
-        Dim Ssilist As String
+        Dim ConnStr As String
         Dim sqlconn As OdbcConnection
-        Ssilist = "DSN=" & odbcsourcer & "; Database=" & databasnamn & ";Uid=v2000;Pwd=" & odbclosen
-        sqlconn = New OdbcConnection(Ssilist)
+        ConnStr = "DSN=" & odbcsourcer & "; Database=" & databasnamn & ";Uid=v2000;Pwd=" & odbclosen
+        sqlconn = New OdbcConnection(ConnStr)
 
         sqlconn.Open()
 
@@ -157,14 +157,14 @@ Public Class Epostarkivf
         epostsubject = ""
         epostbody = ""
 
-        Dim Sqldatabas As String
+        Dim ConnStr As String
         Dim sqlconn As OdbcConnection
         Dim Sqlcmd1 As OdbcCommand
         Dim dr1 As OdbcDataReader
 
         Dim sqlhamtapost As String
-        Sqldatabas = "DSN=" & odbcsourcer & "; Database=" & databasnamn & ";Uid=v2000;Pwd=" & odbclosen
-        sqlconn = New OdbcConnection(Sqldatabas)
+        ConnStr = "DSN=" & odbcsourcer & "; Database=" & databasnamn & ";Uid=v2000;Pwd=" & odbclosen
+        sqlconn = New OdbcConnection(ConnStr)
 
         sqlconn.Open()
         sqlhamtapost = "SELECT *  FROM epostarkiv  "
